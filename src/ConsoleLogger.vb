@@ -8,9 +8,9 @@ Public Class ConsoleLogger
     Protected Overrides Sub Write(_Message As String)
         Try
             ' hh is the 12-hour hour with no AM/PM marker, so 21:05 and 09:05 print the same.
-            Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
-            Debug.Print(_Message)
-            Debug.Print("__________________________________________________________________")
+            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
+            System.Diagnostics.Debug.Print(_Message)
+            System.Diagnostics.Debug.Print("__________________________________________________________________")
         Catch ex As Exception
             Write(ex)
         End Try
@@ -21,15 +21,15 @@ Public Class ConsoleLogger
     ''' </summary>
     Protected Overrides Sub Write(_Exception As Exception)
         Try
-            Debug.Print("Exception Found : ")
-            Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
-            Debug.Print("Type :" & vbTab & " {0}", _Exception.GetType().FullName)
-            Debug.Print("HelpLink :" & vbTab & " {0}", _Exception.HelpLink)
-            Debug.Print("Message :" & vbTab & " {0}", _Exception.Message)
-            Debug.Print("Source :" & vbTab & " {0}", _Exception.Source)
-            Debug.Print("StackTrace :" & vbTab & " {0}", _Exception.StackTrace)
-            Debug.Print("TargetSite :" & vbTab & " {0}", _Exception.TargetSite)
-            Debug.Print("__________________________________________________________________")
+            System.Diagnostics.Debug.Print("Exception Found : ")
+            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
+            System.Diagnostics.Debug.Print("Type :" & vbTab & " {0}", _Exception.GetType().FullName)
+            System.Diagnostics.Debug.Print("HelpLink :" & vbTab & " {0}", _Exception.HelpLink)
+            System.Diagnostics.Debug.Print("Message :" & vbTab & " {0}", _Exception.Message)
+            System.Diagnostics.Debug.Print("Source :" & vbTab & " {0}", _Exception.Source)
+            System.Diagnostics.Debug.Print("StackTrace :" & vbTab & " {0}", _Exception.StackTrace)
+            System.Diagnostics.Debug.Print("TargetSite :" & vbTab & " {0}", _Exception.TargetSite)
+            System.Diagnostics.Debug.Print("__________________________________________________________________")
         Catch ex As Exception
             Write(ex)
         End Try

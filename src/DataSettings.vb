@@ -185,7 +185,8 @@ Public Class DataSettings
     End Function
     Friend Shared Function LoadDataSettings(_Version As String, _ProductName As String, Optional _PreviousVersion As Boolean = False, Optional _MyProductType As MyProductType = MyProductType.MYCADTOOLS) As IDataSettings
         Try
-            If String.IsNullOrEmpty(_Version) OrElse String.IsNullOrEmpty(_ProductName) Then Return Nothing
+            If String.IsNullOrEmpty(_Version) Then _Version = "2021"
+            If String.IsNullOrEmpty(_ProductName) Then _ProductName = "RdStandard"
             Dim _DataSettings As DataSettings = Nothing
 
             Dim lKey As String = _Version & "_" & _ProductName
@@ -315,7 +316,7 @@ Public Class DataSettings
                     If Not blShowWarn Then
                         blShowWarn = True
                         Shell("explorer """ & Path.GetDirectoryName(_Filename) & """", AppWinStyle.NormalNoFocus, False, -1)
-                        MessageBox.Show(String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg011", Nothing), _Filename, Environment.NewLine), "RdStandard",
+                        MessageBox.Show(String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg011"), _Filename, Environment.NewLine), "RdStandard",
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 End Try
@@ -407,7 +408,7 @@ Public Class DataSettings
         Dim _1KB As Integer = 1024
         Dim _XMB As Integer = CInt(Math.Pow(_1KB, 2))
         If _FI.Length > 10 * _XMB Then
-            If Not blAlreadyAsked AndAlso System.Windows.Forms.MessageBox.Show(Nothing, String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg015", Nothing), _pPath), System.Windows.Forms.Application.ProductName, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.Yes Then
+            If Not blAlreadyAsked AndAlso System.Windows.Forms.MessageBox.Show(Nothing, String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg015"), _pPath), System.Windows.Forms.Application.ProductName, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.Yes Then
                 Try
                     My.Computer.FileSystem.DeleteFile(_pPath)
                     Return False

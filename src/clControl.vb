@@ -256,26 +256,26 @@ Public Class clControl
         GetFormState(_thisForm, False, _Indice, _Version, _ProductName, "", _MyProductType)
     End Sub
     Public Sub GetFormState(ByVal _XmlPath As String, ByVal _thisForm As Form) Implements IControl.GetFormState
-        GetFormState(_thisForm, False, "", "", "", "")
+        GetFormState(_thisForm, False, "", "", "", _XmlPath)
     End Sub
 
     Public Sub GetFormState(ByVal _thisForm As Form, ByVal _XmlPath As String, ByVal _InternalControls As Boolean) Implements IControl.GetFormState
-        GetFormState(_thisForm, _InternalControls, "", "", "", "")
+        GetFormState(_thisForm, _InternalControls, "", "", "", _XmlPath)
     End Sub
 
     Public Sub GetFormState(ByVal _XmlPath As String, ByVal _thisForm As Form, ByVal _InternalControls As Boolean, ByVal _Indice As String) Implements IControl.GetFormState
-        GetFormState(_thisForm, _InternalControls, _Indice, "", "", "")
+        GetFormState(_thisForm, _InternalControls, _Indice, "", "", _XmlPath)
     End Sub
 
     Public Sub GetFormState(ByVal _XmlPath As String, ByVal _thisForm As Form, ByVal _Indice As String) Implements IControl.GetFormState
-        GetFormState(_thisForm, False, _Indice, "", "", "")
+        GetFormState(_thisForm, False, _Indice, "", "", _XmlPath)
     End Sub
 
 
     Private Sub SaveFormState(ByVal _thisForm As Form, ByVal _InternalControls As Boolean, ByVal _Indice As String, ByVal _Version As String, ByVal _ProductName As String, ByVal _XmlPath As String) Implements IControl.SaveFormState
         Try
 
-            Dim ThisDataSettings As IDataSettings = DataSettings.LoadDataSettings(_Version, _ProductName, False, MyProductType.MYCADTOOLS)
+            Dim ThisDataSettings As IDataSettings = If(DataSettings.LoadDataSettings(_XmlPath, True), DataSettings.LoadDataSettings(_Version, _ProductName, False, MyProductType.MYCADTOOLS))
             If (ThisDataSettings) Is Nothing Then
                 Return
             End If
@@ -351,19 +351,19 @@ Public Class clControl
         SaveFormState(_thisForm, False, _Indice, _Version, _ProductName, "")
     End Sub
     Public Sub SaveFormState(ByVal _XmlPath As String, ByVal _thisForm As Form) Implements IControl.SaveFormState
-        SaveFormState(_thisForm, False, "", "", "", "")
+        SaveFormState(_thisForm, False, "", "", "", _XmlPath)
     End Sub
 
     Public Sub SaveFormState(ByVal _thisForm As Form, ByVal _XmlPath As String, ByVal _InternalControls As Boolean) Implements IControl.SaveFormState
-        SaveFormState(_thisForm, _InternalControls, "", "", "", "")
+        SaveFormState(_thisForm, _InternalControls, "", "", "", _XmlPath)
     End Sub
 
     Public Sub SaveFormState(ByVal _XmlPath As String, ByVal _thisForm As Form, ByVal _InternalControls As Boolean, ByVal _Indice As String) Implements IControl.SaveFormState
-        SaveFormState(_thisForm, _InternalControls, _Indice, "", "", "")
+        SaveFormState(_thisForm, _InternalControls, _Indice, "", "", _XmlPath)
     End Sub
 
     Public Sub SaveFormState(ByVal _XmlPath As String, ByVal _thisForm As Form, ByVal _Indice As String) Implements IControl.SaveFormState
-        SaveFormState(_thisForm, False, _Indice, "", "", "")
+        SaveFormState(_thisForm, False, _Indice, "", "", _XmlPath)
     End Sub
 
     ''' <summary>
@@ -747,7 +747,7 @@ Public Class clControl
     ''' </summary>
     Public Function OpenFolderDialog() As FolderSelectDialog Implements IControl.OpenFolderDialog
         Dim folderDlg As New FolderSelect.FolderSelectDialog()
-        folderDlg.Title = IoCServiceLocator.pStandardTranslator.Traduction("msg014", Nothing)
+        folderDlg.Title = IoCServiceLocator.pStandardTranslator.Traduction("msg014")
         folderDlg.InitialDirectory = "c:\"
         Return folderDlg
 

@@ -16,6 +16,7 @@ Public Class clEquation
         Set(ByVal value As IEquation.OptionEquation)
             If value >= IEquation.OptionEquation.IgnoreCase Then
                 If value <= IEquation.OptionEquation.IterateParameters Then _options = value
+                If exp IsNot Nothing Then exp.Options = _options
             End If
         End Set
     End Property
@@ -39,7 +40,7 @@ Public Class clEquation
         End Get
         Set(value As String)
             _formula = value
-            exp = New Expression(value)
+            exp = New Expression(value, _options)
         End Set
     End Property
 
