@@ -50,6 +50,9 @@ Friend Module DialogHelper
         Dim _All As New List(Of Control)
         IoCServiceLocator.GetRdControl().GetAllControls(_Form, _All)
         _Texts.AddRange(_All.Select(Function(c) c.Text))
+        ' Mono's message box draws its text instead of holding it in a control.
+        Dim _MessageField = _Form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If _MessageField IsNot Nothing Then _Texts.Add(CStr(_MessageField.GetValue(_Form)))
         Return String.Join("|", _Texts)
     End Function
 
