@@ -360,14 +360,6 @@ Public Class clTranslator
                 End If
             End If
 
-            If values IsNot Nothing Then
-                If values.Length > 0 Then
-                    If Not String.IsNullOrEmpty(txt) Then
-                        txt = String.Format(txt, values)
-                    End If
-                End If
-            End If
-
             Return txt
 
         Catch ex As Exception
@@ -415,14 +407,6 @@ Public Class clTranslator
 
 
             End If
-            If values IsNot Nothing Then
-                If values.Length > 0 Then
-                    If Not String.IsNullOrEmpty(txt) Then
-                        txt = String.Format(txt, values)
-                    End If
-                End If
-            End If
-
             If values IsNot Nothing Then
                 If values.Length > 0 Then
                     If Not String.IsNullOrEmpty(txt) Then
