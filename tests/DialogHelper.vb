@@ -6,15 +6,24 @@ Friend Module DialogHelper
 
     Friend Function AnswerDialog(Of T)(_Answer As Action(Of Form), _Call As Func(Of T)) As T
         Dim _Before As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
+        Dim _Failure As Exception = Nothing
         Using _Timer As New Timer With {.Interval = 100}
             AddHandler _Timer.Tick, Sub()
                                         Dim _Dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso Not _Before.Contains(f))
                                         If _Dialog Is Nothing Then Return
                                         _Timer.Stop()
-                                        _Answer(_Dialog)
+                                        Try
+                                            _Answer(_Dialog)
+                                        Catch ex As Exception
+                                            ' A failed answer closes the dialog, so that the call returns and fails.
+                                            _Failure = ex
+                                            _Dialog.Close()
+                                        End Try
                                     End Sub
             _Timer.Start()
-            Return _Call()
+            Dim _Result As T = _Call()
+            If _Failure IsNot Nothing Then Throw New InvalidOperationException("The dialog could not be answered.", _Failure)
+            Return _Result
         End Using
     End Function
 
