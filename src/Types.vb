@@ -44,7 +44,6 @@ End Structure
 ''' <summary>
 ''' Marks a member that is not to be modified, with its developer and the reason.
 ''' </summary>
-<AttributeUsage(AttributeTargets.All)>
 Public Class NoModifyAttribute
     Inherits Attribute
     Public Sub New(_Developper As enmDevelopper, _Reason As String)
