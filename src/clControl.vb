@@ -35,7 +35,7 @@ Public Class clControl
             If Not _Down Then
                 _Location.Y += ThisSize.Height
             End If
-            Return New PopUp With {.Owner = _Owner, .Location = _Location, .Title = _Title, .Description = _Description, .Image = _Image,
+            Return New PopUp With {.Owner = _Owner, .StartPosition = FormStartPosition.Manual, .Location = _Location, .Title = _Title, .Description = _Description, .Image = _Image,
                             .Size = ThisSize}
         Catch ex As Exception
             Call pRdStandardFileLogger.Err(ex)

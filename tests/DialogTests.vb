@@ -69,14 +69,36 @@ Public Class DialogTests
             Assert.Equal(New Size(400, 80), tip.Size)
             Assert.Equal(New Point(10, 100), tip.Location)
             Assert.Same(owner, tip.Owner)
+            Assert.Equal(New Point(10, 100), ShownLocation(tip))
             Using tall As New Bitmap(300, 700)
                 tip = control.ShowPictureTip(owner, New Point(10, 20), "Title", "Description", tall, True)
                 Assert.Equal(New Size(300, 600), tip.Size)
                 Assert.Equal(New Point(10, 20), tip.Location)
+                Assert.Equal(New Point(10, 20), ShownLocation(tip))
             End Using
             Assert.Null(control.ShowPictureTip(owner, New Point(10, 20), "Title", "Description", Nothing, True))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Shows the tip, reads where it stands, then activates another window, which closes it as it
+    ''' closes for a user.
+    ''' </summary>
+    Private Function ShownLocation(_Tip As Form) As Point
+        _Tip.Show()
+        Windows.Forms.Application.DoEvents()
+        Dim _Shown = _Tip.Location
+        Using _Other As New Form()
+            _Other.Show()
+            _Other.Activate()
+            Dim _Until = Date.Now.AddSeconds(10)
+            While Not _Tip.IsDisposed AndAlso Date.Now < _Until
+                Windows.Forms.Application.DoEvents()
+            End While
+        End Using
+        Assert.True(_Tip.IsDisposed)
+        Return _Shown
+    End Function
 
     <Fact>
     Public Sub HiddenMessageAnswersUntilReleased()
