@@ -115,7 +115,7 @@ Public Class DataSettings
                     If Not String.IsNullOrEmpty(_pPath) Then pDataSettingsAsXmlDocument.Save(_pPath)
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
         Finally
         End Try
@@ -128,6 +128,7 @@ Public Class DataSettings
             If Not _KeyExist Then
                 _Result = GetXmlValue(_DataSettingsAsXmlReaderPreviousVersion, _Key, _Name, _KeyExist)
             End If
+            If _DataSettingsAsXmlReaderPreviousVersion IsNot Nothing Then _DataSettingsAsXmlReaderPreviousVersion.Close()
             _Result = If(_KeyExist, _Result, _Value)
             Return _Result
         Catch ex As Exception
@@ -189,7 +190,7 @@ Public Class DataSettings
             If String.IsNullOrEmpty(_ProductName) Then _ProductName = "RdStandard"
             Dim _DataSettings As DataSettings = Nothing
 
-            Dim lKey As String = _Version & "_" & _ProductName
+            Dim lKey As String = _Version & "_" & _ProductName & If(_PreviousVersion, "_previous", "")
             Dim lKeyPath = DataSettings.GetDataSettingsPath(_Version, _ProductName, _PreviousVersion, _MyProductType)
             Dim _DSByKey As DataSettings = SearchByKey(lKey)
             If _DSByKey IsNot Nothing Then _DataSettings = _DSByKey
@@ -298,11 +299,11 @@ Public Class DataSettings
             If File.Exists(_pPath) Then
                 _Filename = _pPath
                 blFileExist = True
-            ElseIf File.Exists(_pPathOfPreviousVersion) Then
-                _Filename = _pPathOfPreviousVersion
+            ElseIf File.Exists(pPathOfPreviousVersion) Then
+                _Filename = pPathOfPreviousVersion
                 blFileExist = True
-            ElseIf File.Exists(_pPathOfAllUserVersion) Then
-                _Filename = _pPathOfAllUserVersion
+            ElseIf File.Exists(pPathOfAllUserVersion) Then
+                _Filename = pPathOfAllUserVersion
                 blFileExist = True
             End If
 
@@ -312,13 +313,13 @@ Public Class DataSettings
                     _DataSettingsAsXmlDocument.PreserveWhitespace = True
 
                 Catch
-                    _DataSettingsAsXmlDocument = Nothing
                     If Not blShowWarn Then
                         blShowWarn = True
                         Shell("explorer """ & Path.GetDirectoryName(_Filename) & """", AppWinStyle.NormalNoFocus, False, -1)
                         MessageBox.Show(String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg011"), _Filename, Environment.NewLine), "RdStandard",
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
+                    Throw
                 End Try
 
                 Return _DataSettingsAsXmlDocument
@@ -351,12 +352,12 @@ Public Class DataSettings
             Else
                 blFileExist = File.Exists(pPathOfPreviousVersion)
                 If blFileExist Then
-                    If Not CheckSettings(_pPath) Then Return _XmlReader
+                    If Not CheckSettings(pPathOfPreviousVersion) Then Return _XmlReader
                     _XmlReader = XmlReader.Create(pPathOfPreviousVersion)
                 Else
                     blFileExist = File.Exists(pPathOfAllUserVersion)
                     If blFileExist Then
-                        If Not CheckSettings(_pPath) Then Return _XmlReader
+                        If Not CheckSettings(pPathOfAllUserVersion) Then Return _XmlReader
                         _XmlReader = XmlReader.Create(pPathOfAllUserVersion)
                     End If
                 End If
@@ -378,8 +379,8 @@ Public Class DataSettings
             If _KeyExist Then
                 '' advance to the content of the key node
                 _XmlReader.MoveToContent()
-                '' look for the Name first element with that name
-                _KeyExist = _XmlReader.ReadToFollowing(_Name)
+                '' look for the Name first element with that name, inside the key
+                _KeyExist = _XmlReader.ReadToDescendant(_Name)
             Else
                 _XmlReader.Close()
                 Return String.Empty
@@ -387,12 +388,13 @@ Public Class DataSettings
 
             '' advanced to the value node
             '' get the first text node
-            _KeyExist = _XmlReader.Read()
+            _KeyExist = _KeyExist AndAlso _XmlReader.Read()
             _SettingValue = _XmlReader.Value
             If Not String.IsNullOrEmpty(_SettingValue) Then _SettingValue = IoCServiceLocator.GetRdIO.ReplaceSpecialFolderToPath(_SettingValue)
             _XmlReader.Close()
             Return _SettingValue
         Catch ex As System.Xml.XmlException
+            _XmlReader.Close()
             _KeyExist = False
             Return String.Empty
         Catch ex As Exception
@@ -417,6 +419,8 @@ Public Class DataSettings
                     blAlreadyAsked = True
                     Return True
                 End Try
+            Else
+                blAlreadyAsked = True
             End If
         Else
             blAlreadyAsked = False

@@ -28,6 +28,8 @@ Public Class SettingsTests
         settings.SaveXMLSetting("Other", "Name", "Second")
         Assert.Equal("Value", settings.GetXMLSetting("Settings", "Name", "default"))
         Assert.Equal("default", settings.GetXMLSetting("Settings", "Missing", "default"))
+        settings.SaveXMLSetting("Other", "Extra", "Third")
+        Assert.Equal("default", settings.GetXMLSetting("Settings", "Extra", "default"))
         Assert.Equal({"Settings", "Other"}, settings.GetXMLKeys())
         Assert.Contains("<Name>Second</Name>", File.ReadAllText(settings.pPath))
 
@@ -64,11 +66,17 @@ Public Class SettingsTests
         Dim current As IDataSettings = DataSettings.LoadDataSettings("2030", product)
         Assert.Equal("2030", current.pVersion)
         Assert.Equal(product, current.pProductName)
+        current.SaveXMLSetting("Other", "Name", "from 2030")
+        Assert.Equal({"Settings", "Other"}, current.GetXMLKeys())
         Assert.Equal("from 2029", current.GetXMLSetting("Settings", "Name", "default"))
         Assert.Equal("default", current.GetXMLSetting("Settings", "Missing", "default"))
+        Assert.Contains("from 2029", File.ReadAllText(current.pPath))
 
+        Dim currentPath As String = current.pPath
         Dim previous As IDataSettings = DataSettings.LoadDataSettings("2030", product, True)
         Assert.Equal(Path.Combine(IoCServiceLocator.GetRdIO().GetUserDataFolderPath("2029", product), "DataSettings.xml"), previous.pPath)
+        Assert.Equal(currentPath, current.pPath)
+        Assert.Same(current, DataSettings.LoadDataSettings("2030", product))
     End Sub
 
     <Fact>
@@ -90,9 +98,10 @@ Public Class SettingsTests
         AnswerDialog(Sub(dialog)
                          warning = DialogTexts(dialog)
                          ClickButton(dialog, "OK")
-                     End Sub, Sub() settings.SaveXMLSetting("Settings", "Name", "Value"))
+                     End Sub, Sub() Assert.Throws(Of Xml.XmlException)(Sub() settings.SaveXMLSetting("Settings", "Name", "Value")))
         Assert.StartsWith("RdStandard|", warning)
         Assert.Contains("The settings file " & file & " can't be read.", warning)
+        Assert.Throws(Of Xml.XmlException)(Function() settings.GetXMLKeys())
         Assert.Equal("<XML><Settings>", IO.File.ReadAllText(file))
     End Sub
 
@@ -101,6 +110,16 @@ Public Class SettingsTests
         Directory.CreateDirectory(folder)
         Dim file As String = Path.Combine(folder, "DataSettings.xml")
         IO.File.WriteAllText(file, "<XML><Settings><Name>Value</Name></Settings>" & New String(" "c, 11 * 1024 * 1024) & "</XML>")
+        Dim kept As IDataSettings = DataSettings.LoadDataSettings(Path.Combine(folder, "Kept.xml"))
+        IO.File.Copy(file, kept.pPath)
+        Dim questions As Integer = 0
+        For read As Integer = 1 To 2
+            Assert.Equal("Value", AnswerDialog(Sub(dialog)
+                                                   questions += 1
+                                                   ClickButton(dialog, "No")
+                                               End Sub, Function() kept.GetXMLSetting("Settings", "Name", "default")))
+        Next
+        Assert.Equal(1, questions)
         Dim settings As IDataSettings = DataSettings.LoadDataSettings(file)
         IoCServiceLocator.pStandardTranslator.SetLanguage(e_Language.EN)
         Dim question As String = ""
