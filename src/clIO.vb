@@ -127,6 +127,7 @@ Public Class clIO
             lsSpecialFolder.Add(sSpecialF)
             sSpecialF.Emun = System.Environment.SpecialFolder.StartMenu
             sSpecialF.stName = "%StartMenu%"
+            lsSpecialFolder.Add(sSpecialF)
             sSpecialF.Emun = System.Environment.SpecialFolder.Startup
             sSpecialF.stName = "%Startup%"
             lsSpecialFolder.Add(sSpecialF)
@@ -227,6 +228,7 @@ Public Class clIO
             lsSpecialFolder.Add(sSpecialF)
             sSpecialF.Emun = System.Environment.SpecialFolder.StartMenu
             sSpecialF.stName = "%StartMenu%"
+            lsSpecialFolder.Add(sSpecialF)
             sSpecialF.Emun = System.Environment.SpecialFolder.Startup
             sSpecialF.stName = "%Startup%"
             lsSpecialFolder.Add(sSpecialF)
@@ -509,6 +511,8 @@ Public Class clIO
             attr = File.GetAttributes(_Path)
             Return (attr And FileAttributes.Directory) <> FileAttributes.Directory
         Catch ex As FileNotFoundException
+            Return False
+        Catch ex As DirectoryNotFoundException
             Return False
         End Try
     End Function

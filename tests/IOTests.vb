@@ -119,6 +119,8 @@ Public Class IOTests
         Assert.True(rdIO.IsFile(file))
         Assert.False(rdIO.IsFile(folder))
         Assert.False(rdIO.IsFile(Path.Combine(folder, "missing")))
+        Assert.False(rdIO.IsFile(Path.Combine(folder, "missing", "file.txt")))
+        Assert.False(rdIO.IsReadOnlyFile(Path.Combine(folder, "missing", "file.txt")))
         Assert.False(rdIO.IsReadOnlyFile(file))
         Assert.False(rdIO.GetFileAttributes(file, FileAttributes.ReadOnly))
         Assert.False(rdIO.GetFileAttributes("", FileAttributes.ReadOnly))
