@@ -109,7 +109,7 @@ End Interface
 Public Interface IStrings
     Function SplitString(_Value As String, _Split As String(), Optional _RemoveEmptyEntries As Boolean = True) As List(Of String)
     Function Split(_Field As String, _Separator As String, _bRemoveEmptyEntries As Boolean) As List(Of String)
-    Function GetTimeStamp(Optional _Pattern As String = "yyyyMMdd_hhmmss") As String
+    Function GetTimeStamp(Optional _Pattern As String = "yyyyMMdd_HHmmss") As String
     Sub AddArrayList(ByRef _List As Array, _Value As Object, Optional _NoDuplicate As Boolean = False, Optional ByRef _Existe As Boolean = False)
     Function AddCollection(_Collection1 As Collection, _Collection2 As Collection) As Collection
     Function SuppressAccents(_Text As String) As String

@@ -43,7 +43,7 @@ Public Class clStrings
         End Try
     End Function
 
-    Public Function GetTimeStamp(Optional _Pattern As String = "yyyyMMdd_hhmmss") As String Implements IStrings.GetTimeStamp
+    Public Function GetTimeStamp(Optional _Pattern As String = "yyyyMMdd_HHmmss") As String Implements IStrings.GetTimeStamp
         Try
             Return String.Format("{0:" & _Pattern & "}", Now)
         Catch ex As Exception

@@ -64,6 +64,17 @@ Public Class CoreTests
         Assert.Equal({"a", "b"}, strings.Split("a--b--", "--", True))
         Assert.Null(strings.Split("", "-", True))
         Assert.Matches("^\d{8}_\d{6}$", strings.GetTimeStamp())
+        ' Mono takes the local time zone from TZ: one where it is now the afternoon.
+        Dim zone As String = Environment.GetEnvironmentVariable("TZ")
+        Dim offset As Integer = 14 - Date.UtcNow.Hour
+        Try
+            Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(offset > 0, "-", "+") & System.Math.Abs(offset))
+            TimeZoneInfo.ClearCachedData()
+            Assert.Matches("^\d{8}_1[45]\d{4}$", strings.GetTimeStamp())
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
 
         Dim list As Array = Nothing
         Dim exists As Boolean
