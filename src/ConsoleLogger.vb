@@ -7,8 +7,7 @@ Public Class ConsoleLogger
     ''' </summary>
     Protected Overrides Sub Write(_Message As String)
         Try
-            ' hh is the 12-hour hour with no AM/PM marker, so 21:05 and 09:05 print the same.
-            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
+            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd HH:mm"))
             System.Diagnostics.Debug.Print(_Message)
             System.Diagnostics.Debug.Print("__________________________________________________________________")
         Catch ex As Exception
@@ -22,7 +21,7 @@ Public Class ConsoleLogger
     Protected Overrides Sub Write(_Exception As Exception)
         Try
             System.Diagnostics.Debug.Print("Exception Found : ")
-            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd hh:mm"))
+            System.Diagnostics.Debug.Print(Date.Now.ToString("MM-dd HH:mm"))
             System.Diagnostics.Debug.Print("Type :" & vbTab & " {0}", _Exception.GetType().FullName)
             System.Diagnostics.Debug.Print("HelpLink :" & vbTab & " {0}", _Exception.HelpLink)
             System.Diagnostics.Debug.Print("Message :" & vbTab & " {0}", _Exception.Message)

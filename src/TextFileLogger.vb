@@ -36,7 +36,7 @@ Public Class TextFileLogger
         Try
             ' et assurez-vous que le stream est à jour
         
-            pLogFile.WriteLine(DateTime.Now.ToString("MM-dd hh:mm"))
+            pLogFile.WriteLine(DateTime.Now.ToString("MM-dd HH:mm"))
             pLogFile.WriteLine(_Message)
             pLogFile.WriteLine("__________________________________________________________________")
             ' Flushing per entry keeps the file current even when pLogFile was replaced by a
@@ -52,7 +52,7 @@ Public Class TextFileLogger
         Try
             ' et assurez-vous que le stream est à jour
             pLogFile.WriteLine("Exception Found : ")
-            pLogFile.WriteLine(DateTime.Now.ToString("MM-dd hh:mm"))
+            pLogFile.WriteLine(DateTime.Now.ToString("MM-dd HH:mm"))
             pLogFile.WriteLine("Type :" & vbTab & " {0}", _Exception.[GetType]().FullName)
             pLogFile.WriteLine("HelpLink :" & vbTab & " {0}", _Exception.HelpLink)
             pLogFile.WriteLine("Message :" & vbTab & " {0}", _Exception.Message)
@@ -88,7 +88,7 @@ Public Class TextFileLogger
         Try
 
             'Suppression des fichiers de log de plus de 5 jours
-            DeleteLogFile()
+            DeleteLogFile(_MyProductType:=_MyProductType)
 
             ' Nothing compares equal to "" in Visual Basic, so a null name also falls back to
             ' "RdStandard".
@@ -183,7 +183,7 @@ Public Class TextFileLogger
                 If (DateTime.Now.ToOADate - lifCreationDate.ToOADate) > _NbDay Then
                     Try
                         IO.File.Delete(sBaseDirectory)
-                    Catch ex As IOException
+                    Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
                         iErrors += +1
                     End Try
                 End If
