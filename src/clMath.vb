@@ -101,7 +101,7 @@ Public Class clMath
                 Return 0
             End If
             ' Recup du Signe        
-            Signe = If(stValue.StartsWith("-"), -1, 1)
+            Signe = If(stValue.Trim().StartsWith("-"), -1, 1)
             stValue = stValue.Trim()
 
 
@@ -228,21 +228,23 @@ Public Class clMath
             Dim dbLastDiff As Double = 1.0E+12
             Dim dbDiff As Double
             Dim blPassed As Boolean = False
-            ' For a value at or above zero, the numerator climbs until it passes the value, then
-            ' steps back. The search ends on the nearest numerator, the lower one on a tie. With
-            ' denominator 4, 0.4 gives 2, 0.3 gives 1 and 0.375 gives 1, all returning False.
+            ' The numerator moves away from zero, toward the value, until it passes the value, then
+            ' steps back. The search ends on the nearest numerator, the one nearer zero on a tie.
+            ' With denominator 4, 0.4 gives 2, 0.3 gives 1, 0.375 gives 1 and -0.7 gives -3, all
+            ' returning False.
+            Dim inSign As Integer = Math.Sign(_dbValue)
             Do
                 dbDiff = Math.Round(_dbValue - _lgNumerator / _lgDenonimator, 6)
-                Select Case dbDiff
+                Select Case dbDiff * inSign
                     Case Is > 0
-                        _lgNumerator += 1
+                        _lgNumerator += inSign
                         If blPassed Then
                             If dbLastDiff < Math.Abs(dbDiff) Then
                                 Return False
                             End If
                         End If
                     Case Is < 0
-                        _lgNumerator -= 1
+                        _lgNumerator -= inSign
                         If blPassed Then
                             Return False
                         End If
@@ -284,18 +286,20 @@ Public Class clMath
             Dim dbLastDiff As Double = 1.0E+12
             Dim dbDiff As Double
             Dim blPassed As Boolean = False
+            ' As in GetFractionWithDenumerator, the numerator moves away from zero, toward the value.
+            Dim inSign As Integer = Math.Sign(Value)
             Do
                 dbDiff = Math.Round(Value - Numerator / Denonimator, 6)
-                Select Case dbDiff
+                Select Case dbDiff * inSign
                     Case Is > 0
-                        Numerator += 1
+                        Numerator += inSign
                         If blPassed Then
                             If dbLastDiff < Math.Abs(dbDiff) Then
                                 Return False
                             End If
                         End If
                     Case Is < 0
-                        Numerator -= 1
+                        Numerator -= inSign
                         If blPassed Then
                             Return False
                         End If

@@ -51,6 +51,12 @@ Public Class MathTests
         Assert.Equal({2L, 3L}, {integerPart, numerator})
         Assert.False(math.GetFractionWithDenumeratorAndIntegerPart(2.3, integerPart, numerator, denominator))
         Assert.Equal({2L, 1L}, {integerPart, numerator})
+        Assert.True(math.GetFractionWithDenumeratorAndIntegerPart(-2.75, integerPart, numerator, denominator))
+        Assert.Equal({-2L, -3L}, {integerPart, numerator})
+        Assert.False(math.GetFractionWithDenumeratorAndIntegerPart(-2.7, integerPart, numerator, denominator))
+        Assert.Equal({-2L, -3L}, {integerPart, numerator})
+        Assert.False(math.GetFractionWithDenumerator(-0.7, numerator, denominator))
+        Assert.Equal(-3, numerator)
     End Sub
 
     <Fact>
