@@ -27,6 +27,7 @@ Public Class clEquation
         End Get
         Set(value As List(Of Tuple(Of String, Double)))
             Me._parameters = value
+            If Me.exp Is Nothing Then Return
             Me.exp.Parameters.Clear()
             For Each par In value
                 Me.exp.Parameters(par.Item1) = par.Item2
@@ -41,6 +42,7 @@ Public Class clEquation
         Set(value As String)
             _formula = value
             exp = New Expression(value, _options)
+            If _parameters IsNot Nothing Then Parameters = _parameters
         End Set
     End Property
 

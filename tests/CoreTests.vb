@@ -41,6 +41,8 @@ Public Class CoreTests
         equation.Formula = "Pow(x, 2) + y / 4"
         equation.Parameters = New List(Of Tuple(Of String, Double)) From {Tuple.Create("x", 3.0), Tuple.Create("y", 2.0)}
         Assert.Equal(9.5, Double.Parse(equation.Evaluate(), Globalization.CultureInfo.CurrentCulture))
+        equation.Formula = "x * y"
+        Assert.Equal("6", equation.Evaluate())
     End Sub
 
     <Fact>
