@@ -31,9 +31,9 @@ Public Class clControl
     Public Function ShowPictureTip(ByVal _Owner As Form, ByVal _Location As Point, ByVal _Title As String, ByVal _Description As String, ByVal _Image As Image, ByVal _Down As Boolean) As Form
         Try
             Dim ThisSize As Size = New Size(Math.Max(Math.Min(_Image.Width, 400), 80), Math.Max(Math.Min(_Image.Height, 600), 80))
-            ' When _Down is False, Y moves down by the popup height.
+            ' When _Down is False, the popup stands above the point: Y moves up by its height.
             If Not _Down Then
-                _Location.Y += ThisSize.Height
+                _Location.Y -= ThisSize.Height
             End If
             Return New PopUp With {.Owner = _Owner, .StartPosition = FormStartPosition.Manual, .Location = _Location, .Title = _Title, .Description = _Description, .Image = _Image,
                             .Size = ThisSize}
@@ -436,6 +436,7 @@ Public Class clControl
             If dResult = DialogResult.OK Then
                 _Reply = InputBoxApp.pReply
             End If
+            InputBoxApp.Dispose()
             If _FormParent IsNot Nothing Then
                 _FormParent.TopMost = bTopMost
             End If
@@ -486,6 +487,7 @@ Public Class clControl
             If dResult = 0 Then
                 dResult = MessageBoxShowShowApp.ShowDialog()
             End If
+            MessageBoxShowShowApp.Dispose()
 
             If _Form IsNot Nothing Then
                 _Form.TopMost = bTopMost
@@ -512,6 +514,7 @@ Public Class clControl
                 ff.StartPosition = FormStartPosition.CenterScreen
                 ff.ShowDialog()
             End If
+            ff.Dispose()
             If _Form IsNot Nothing Then
                 _Form.TopMost = bTopMost
             End If
@@ -568,53 +571,53 @@ Public Class clControl
                     cntrStart = stxt.Length
             End Select
 
-            'pour chaque caractère saisi
-            For i = 1 To Len(obTextBox.Text)
+            'pour chaque caractère saisi, du dernier au premier : un retrait ne décale pas ceux qui restent
+            For i = Len(obTextBox.Text) To 1 Step -1
                 c = Mid(obTextBox.Text, i, 1)
 
                 Select Case Asc(c)
                     Case 48 To 57 'chiffres non baladeurs
                     Case Asc("&") ' = maj 1
-                        stxt = Replace(obTextBox.Text, c, "1", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "1", 1, -1, CompareMethod.Binary)
                     Case Asc("é") ' = maj 2
-                        stxt = Replace(obTextBox.Text, c, "2", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "2", 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(34)) ' = maj 3
-                        stxt = Replace(obTextBox.Text, c, "3", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "3", 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(39)) ' = maj 4
-                        stxt = Replace(obTextBox.Text, c, "4", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "4", 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(40)) ' = maj 5
-                        stxt = Replace(obTextBox.Text, c, "5", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "5", 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(45)) ' = maj 6
-                        If Not WithOperator Then stxt = Replace(obTextBox.Text, c, "6", 1, -1, CompareMethod.Binary)
+                        If Not WithOperator Then stxt = Replace(stxt, c, "6", 1, -1, CompareMethod.Binary)
                     Case Asc("è") ' = maj 7
-                        stxt = Replace(obTextBox.Text, c, "7", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "7", 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(95)) ' = maj 8
-                        stxt = Replace(obTextBox.Text, c, "8", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "8", 1, -1, CompareMethod.Binary)
                     Case Asc("ç") ' = maj 9
-                        stxt = Replace(obTextBox.Text, c, "9", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "9", 1, -1, CompareMethod.Binary)
                     Case Asc("à") ' = maj 0
-                        stxt = Replace(obTextBox.Text, c, "0", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "0", 1, -1, CompareMethod.Binary)
                     Case Asc("=") ' = + /
-                        stxt = Replace(obTextBox.Text, c, "+", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "+", 1, -1, CompareMethod.Binary)
                     Case Asc(":") ' = / /
-                        stxt = Replace(obTextBox.Text, c, "/", 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, "/", 1, -1, CompareMethod.Binary)
                     Case Asc(",")
-                        stxt = Replace(obTextBox.Text, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Asc(".")
-                        stxt = Replace(obTextBox.Text, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Asc(Chr(13))
-                        stxt = Replace(obTextBox.Text, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Asc(";")
-                        stxt = Replace(obTextBox.Text, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
+                        stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Else
                         If i = 1 And WithOperator = False Then
-                            stxt = Mid(obTextBox.Text, i + 1)
+                            stxt = Mid(stxt, i + 1)
                         End If
                         If i > 1 And i < Len(obTextBox.Text) And WithOperator = False Then
-                            stxt = Left(obTextBox.Text, i - 1) & Mid(obTextBox.Text, i + 1)
+                            stxt = Left(stxt, i - 1) & Mid(stxt, i + 1)
                         End If
                         If i = Len(obTextBox.Text) And WithOperator = False Then
-                            stxt = Left(obTextBox.Text, i - 1)
+                            stxt = Left(stxt, i - 1)
                         End If
                 End Select
             Next

@@ -113,7 +113,7 @@ Public Class ControlTests
         End Using
 
         Dim sep As String = IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator()
-        For Each entry In {({"12a", "12"}), ({"1,5", "1" & sep & "5"}), ({"é", "2"}), ({"7-", "76"})}
+        For Each entry In {({"12a", "12"}), ({"1,5", "1" & sep & "5"}), ({"é", "2"}), ({"7-", "76"}), ({"&é", "12"}), ({"a1b2c", "12"})}
             Using box As New TextBox With {.Text = entry(0)}
                 control.SuppressAlphaChars(box)
                 Assert.Equal(entry(1), box.Text)
