@@ -40,9 +40,10 @@ Public Class clTranslator
                 ' GetManifestResourceStream returns Nothing for a name not found in the assembly,
                 ' and the Load below then fails. The name must match the embedded resource name
                 ' exactly.
-                Dim oStream = pAssembly.GetManifestResourceStream(pNLSRessourceOrNLSPath)
-                _xmlNlsDoc = New XmlDocument()
-                _xmlNlsDoc.Load(oStream)
+                Using oStream = pAssembly.GetManifestResourceStream(pNLSRessourceOrNLSPath)
+                    _xmlNlsDoc = New XmlDocument()
+                    _xmlNlsDoc.Load(oStream)
+                End Using
             End If
             Return _xmlNlsDoc
         End Get
@@ -242,8 +243,9 @@ Public Class clTranslator
                 Dim product As String = "2021"
                 Dim ds = DataSettings.LoadDataSettings(product, "myCADpassport", False, MyProductType.MYCADTOOLS)
                 Dim stLangFromIni As String = ds.GetXMLSetting("Settings", "ComboBoxLanguage.SelectedIndex", "")
-                ' Only indexes 0 to 7 are mapped here. Any other stored value takes the culture
-                ' code.
+                ' Indexes 0 to 7 are mapped here. Indexes 8 to 12 name languages without an
+                ' e_Language member, which end as EN below, as they do through GetLangage. Any
+                ' other stored value takes the culture code.
                 Select Case stLangFromIni
                     Case "0"
                         language = "fr"
@@ -261,6 +263,8 @@ Public Class clTranslator
                         language = "es"
                     Case "7"
                         language = "it"
+                    Case "8", "9", "10", "11", "12"
+                        language = "en"
                     Case Else
                         language = CultureInfo.CurrentCulture.TwoLetterISOLanguageName
                         language = If(Not String.IsNullOrEmpty(language), language, "en")
@@ -965,10 +969,6 @@ ContextMenuRecurcive:
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Errors are swallowed here, so a failing sub-menu silently drops its remaining items from the
-    ''' template.
-    ''' </summary>
     Private Sub RecurciveMenuStrip(ByVal oToolStripMenuItem As ToolStripMenuItem, ByVal xmlRootNode As Xml.XmlNode, ByVal stFormName2 As String)
         Try
             For Each obj As Object In oToolStripMenuItem.DropDown.Items
@@ -986,6 +986,7 @@ ContextMenuRecurcive:
             Next
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -1006,7 +1007,7 @@ ContextMenuRecurcive:
         Do
             ' Walks visual parents upward from the control.
             depobj = System.Windows.Media.VisualTreeHelper.GetParent(depobj)
-            If depobj.GetType.BaseType.Name = "Window" Then
+            If depobj IsNot Nothing AndAlso depobj.GetType.BaseType.Name = "Window" Then
                 Return depobj
             End If
         Loop Until depobj Is Nothing
@@ -1126,6 +1127,7 @@ ContextMenuRecurcive:
                         Dim gv As Controls.GridView = CType(lw.View, Controls.GridView)
                         Dim icount As Integer = 0
                         For Each col As Controls.GridViewColumn In gv.Columns
+                            oTranslate = New TranslateObject
                             ' Columns are keyed by position, for example
                             ' "winMain.lvItems.Column(0).Header".
                             oTranslate.FullName = String.Format("{0}.{1}.Column({2}).Header", oWindow.Name, lw.Name, icount)
