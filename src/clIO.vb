@@ -66,8 +66,7 @@ Public Class clIO
             s.fMask = &HC 'SEE_MASK_INVOKEIDLIST
             s.lpVerb = "properties"
             s.hwnd = Parent
-            If ShellExecute(s) = 1 Then
-            End If
+            ShellExecute(s)
         Catch ex As Exception
             Throw
         End Try
@@ -82,8 +81,6 @@ Public Class clIO
         Try
             Dim lsSpecialFolder As New List(Of s_SpecialFolder)
             If _Path Is Nothing Or _Path = "" Then Return _Path
-            Dim assembly As Reflection.Assembly = Reflection.Assembly.GetAssembly(Me.GetType())
-            Dim AsmName = assembly.GetName
             Dim Key As String = "SOFTWARE\Sysaza\myCADtools\App Paths"
             Dim myCADtoolsPath As String = IoCServiceLocator.GetRdRegister().GetValue(Microsoft.Win32.RegistryHive.LocalMachine, Key, "")
 
@@ -164,9 +161,7 @@ Public Class clIO
             ' A path without '%' has nothing to expand, so it skips the registry lookup.
             If (Not (InStr(_Path, "%") > 0)) Then Return _Path
 
-            Dim assembly As Reflection.Assembly = Reflection.Assembly.GetAssembly(Me.GetType())
-            Dim AsmName = assembly.GetName
-            Dim Key As String = ("SOFTWARE\Sysaza\myCADtools\App Paths")
+            Dim Key As String = "SOFTWARE\Sysaza\myCADtools\App Paths"
             Dim myCADtoolsPath As String = IoCServiceLocator.GetRdRegister().GetValue(Microsoft.Win32.RegistryHive.LocalMachine, Key, "")
             ' Must run before the generic %myCADtools% replacement. It maps the ToolBarMyCad
             ' subfolder onto the install folder itself; otherwise "\ToolBarMyCad" would stay
@@ -177,10 +172,7 @@ Public Class clIO
             ' clmyCAD is only reached when the web placeholder is actually present. Only the first
             ' link returned is used.
             If (_Path.ToLower.Contains("%myCADservices%".ToLower)) Then
-                Dim instance As clmyCAD
-                instance = clmyCAD.GetInstance
-                _Path = Replace(_Path, "%myCADservices%", instance.GetWebSiteLink(e_SiteWebLink.myCADServices)(0), 1, , CompareMethod.Text)
-                instance = Nothing
+                _Path = Replace(_Path, "%myCADservices%", clmyCAD.GetInstance.GetWebSiteLink(e_SiteWebLink.myCADServices)(0), 1, , CompareMethod.Text)
             End If
 
             ' Each stage ends with the same check, so fully expanded paths skip the remaining
@@ -256,16 +248,15 @@ Public Class clIO
     ''' </summary>
     Public Function GetExePath(ByRef _PathName As String) As Boolean Implements IIO.GetExePath
         Try
-            Dim BadEXEPathName As String = Path.GetFileName(_PathName)
+            Dim ExeFileName As String = Path.GetFileName(_PathName)
 
-            BadEXEPathName = System.IO.Path.GetFileName(_PathName)
             Dim value As String = IoCServiceLocator.GetRdRegister().GetValue(
                 Microsoft.Win32.RegistryHive.LocalMachine,
-                "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & BadEXEPathName,
+                "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & ExeFileName,
                 "Path")
 
             If value Is Nothing = False AndAlso System.IO.Directory.Exists(value) = True Then
-                _PathName = Path.Combine(value, BadEXEPathName)
+                _PathName = Path.Combine(value, ExeFileName)
             Else
                 _PathName = ""
             End If
@@ -287,10 +278,9 @@ Public Class clIO
         Try
             ' Only the empty string falls back to "2021"; Nothing is not replaced.
             If "".Equals(_Version) Then _Version = "2021"
-            Dim s_SoftType As MyProductType = _MyProductType
             Dim stSOFTTYPE As String = ""
 
-            Select Case s_SoftType
+            Select Case _MyProductType
                 Case MyProductType.MYCADTOOLS
                     stSOFTTYPE = "\myCADtools"
                 Case MyProductType.MYPDMTOOLS
@@ -318,7 +308,6 @@ Public Class clIO
     Public Function GetUserDocumentFolderPath(_ProductName As String, Optional _myProductType As MyProductType = MyProductType.MYCADTOOLS) As String Implements IIO.GetUserDocumentFolderPath
         Dim result As String
         Try
-            Dim rdAsm As System.Reflection.Assembly = Reflection.Assembly.GetAssembly(Me.GetType())
             result = My.Computer.FileSystem.SpecialDirectories.MyDocuments
 
             Select Case _myProductType
@@ -350,10 +339,9 @@ Public Class clIO
         Try
             Dim result As String
 
-            Dim s_SoftType As MyProductType = _MyProductType
             Dim stSOFTTYPE As String = ""
 
-            Select Case s_SoftType
+            Select Case _MyProductType
                 Case MyProductType.MYCADTOOLS
                     stSOFTTYPE = "\myCADtools"
                 Case MyProductType.MYPDMTOOLS
@@ -477,9 +465,7 @@ Public Class clIO
     ''' </summary>
     Public Function RemoveProhibitedCharacters(_PathName As String, Optional _ProhibitedCharacters As String = "\/:*?""""<>|") As String Implements IIO.RemoveProhibitedCharacters
         Try
-            Dim myString As String
-            myString = _ProhibitedCharacters
-            For Each RestrictedChar As Char In myString
+            For Each RestrictedChar As Char In _ProhibitedCharacters
                 _PathName = _PathName.Replace(RestrictedChar, String.Empty)
             Next
 
@@ -537,19 +523,19 @@ Public Class clIO
         Dim lsFileInfo() As System.IO.FileInfo = oDirInfo.GetFiles
 
         Dim lsDirInfoT() As DirectoryInfo
-        Dim toto As Integer
+        Dim inPreviousLength As Integer
         Dim CompteurArray As Integer
 
         If _FilesInfo Is Nothing Then
             _FilesInfo = lsFileInfo
         Else
-            toto = _FilesInfo.Length
+            inPreviousLength = _FilesInfo.Length
 
             ' With 3 existing entries and 2 new files, the array grows to indices 0..4 and the new
             ' files land at 3 and 4.
-            ReDim Preserve _FilesInfo(toto + lsFileInfo.Length - 1)
+            ReDim Preserve _FilesInfo(inPreviousLength + lsFileInfo.Length - 1)
             For CompteurArray = 0 To lsFileInfo.Length - 1
-                _FilesInfo(toto + CompteurArray) = lsFileInfo(CompteurArray)
+                _FilesInfo(inPreviousLength + CompteurArray) = lsFileInfo(CompteurArray)
             Next
         End If
 
@@ -570,7 +556,6 @@ Public Class clIO
     Private Function GetSignature(_PathName As String) As String() Implements IIO.GetSignature
         Dim XCert As System.Security.Cryptography.X509Certificates.X509Certificate = Nothing
         Try
-            Dim signatureInfo As String() = New String() {"False", String.Empty, String.Empty}
             XCert = System.Security.Cryptography.X509Certificates.X509Certificate.CreateFromSignedFile(_PathName)
             If Not XCert Is Nothing Then
                 Return New String() {"True", String.Format("{0} ({1})", XCert.Subject, XCert.GetIssuerName()), String.Format("De {0} à {1}", XCert.GetEffectiveDateString, XCert.GetExpirationDateString)}
