@@ -119,9 +119,6 @@ Public Class clControl
             Dim screenBounds As Rectangle
             screenBounds = Screen.PrimaryScreen.Bounds
 
-            Dim clmyCAD As clmyCAD
-            clmyCAD = clmyCAD.GetInstance()
-
             ' The product settings are loaded even when _XmlPath is used, because they are the
             ' per-key fallback below.
             Dim basicDataSettings = DataSettings.LoadDataSettings(_Version, _ProductName, False, _MyProductType)
@@ -187,10 +184,10 @@ Public Class clControl
             _thisForm.Height = iHeight
             _thisForm.TopMost = bTopMost
 
-            ' The default "0" is FormWindowState.Normal. The integer is assigned to the enum by
+            ' The default is FormWindowState.Normal. The integer is assigned to the enum by
             ' implicit conversion under Option Strict Off.
-            sValue = ThisDataSettings.GetXMLSetting("FormState", _thisForm.Name & _Indice & ".WindowState", CStr(0))
-            If (sValue Is Nothing) Then sValue = basicDataSettings.GetXMLSetting("FormState", _thisForm.Name & _Indice & ".WindowState", CStr(0))
+            sValue = ThisDataSettings.GetXMLSetting("FormState", _thisForm.Name & _Indice & ".WindowState", CStr(FormWindowState.Normal))
+            If (sValue Is Nothing) Then sValue = basicDataSettings.GetXMLSetting("FormState", _thisForm.Name & _Indice & ".WindowState", CStr(FormWindowState.Normal))
             _thisForm.WindowState = CInt(sValue)
 
             If (_InternalControls) Then
@@ -422,9 +419,7 @@ Public Class clControl
     ''' answers OK.
     ''' </summary>
     Public Function InputBoxMessage(ByVal _FormParent As Form, ByVal _Message As String, ByRef _Reply As String, Optional ByVal _Title As String = "myCADtools") As DialogResult Implements IControl.InputBoxMessage
-        Dim clmyCAD As clmyCAD
         Try
-            clmyCAD = clmyCAD.GetInstance()
             Dim bTopMost As Boolean
             If _FormParent IsNot Nothing Then
                 bTopMost = _FormParent.TopMost
@@ -468,9 +463,7 @@ Public Class clControl
     End Function
 
     Public Function ShowMessageDontShowAgain(ByVal _Text As String, ByVal _Buttons As MessageBoxButtons, ByVal _Icons As MessageBoxIcon, ByVal _Form As Form, ByVal _Application As String, ByVal _Hyperlink As String) As DialogResult Implements IControl.ShowMessageDontShowAgain
-        Dim clmyCAD As clmyCAD
         Try
-            clmyCAD = clmyCAD.GetInstance()
             Dim bTopMost As Boolean
             If _Form IsNot Nothing Then
                 bTopMost = _Form.TopMost
@@ -480,14 +473,14 @@ Public Class clControl
             ' ShowMessage.
             If _Application = "" Then _Application = "RdStandard"
             Dim dResult As DialogResult
-            Dim MessageBoxShowShowApp = New MessageBoxShow(_Text, _Buttons, _Icons, dResult, _Application, "", _Hyperlink) With {.TopMost = True}
+            Dim MessageBoxShowApp = New MessageBoxShow(_Text, _Buttons, _Icons, dResult, _Application, "", _Hyperlink) With {.TopMost = True}
             ' dResult is handed to the MessageBoxShow constructor, and the dialog is shown only if
-            ' dResult is still 0 (DialogResult.None) afterwards. Any other value is returned
-            ' without showing anything.
-            If dResult = 0 Then
-                dResult = MessageBoxShowShowApp.ShowDialog()
+            ' dResult is still DialogResult.None afterwards. Any other value is returned without
+            ' showing anything.
+            If dResult = DialogResult.None Then
+                dResult = MessageBoxShowApp.ShowDialog()
             End If
-            MessageBoxShowShowApp.Dispose()
+            MessageBoxShowApp.Dispose()
 
             If _Form IsNot Nothing Then
                 _Form.TopMost = bTopMost
@@ -506,15 +499,15 @@ Public Class clControl
                 _Form.TopMost = False
             End If
             If _ApplicationName = "" Then _ApplicationName = "RdStandard"
-            Dim ff As Form = New DontShowMessages(_ApplicationName, _ApplicationVersion)
+            Dim DontShowMessagesApp As Form = New DontShowMessages(_ApplicationName, _ApplicationVersion)
             ' With an owner, the dialog is modal to it; without one, it is centered on the screen.
             If _Form IsNot Nothing Then
-                ff.ShowDialog(_Form)
+                DontShowMessagesApp.ShowDialog(_Form)
             Else
-                ff.StartPosition = FormStartPosition.CenterScreen
-                ff.ShowDialog()
+                DontShowMessagesApp.StartPosition = FormStartPosition.CenterScreen
+                DontShowMessagesApp.ShowDialog()
             End If
-            ff.Dispose()
+            DontShowMessagesApp.Dispose()
             If _Form IsNot Nothing Then
                 _Form.TopMost = bTopMost
             End If
@@ -581,17 +574,17 @@ Public Class clControl
                         stxt = Replace(stxt, c, "1", 1, -1, CompareMethod.Binary)
                     Case Asc("é") ' = maj 2
                         stxt = Replace(stxt, c, "2", 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(34)) ' = maj 3
+                    Case Asc("""") ' = maj 3
                         stxt = Replace(stxt, c, "3", 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(39)) ' = maj 4
+                    Case Asc("'") ' = maj 4
                         stxt = Replace(stxt, c, "4", 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(40)) ' = maj 5
+                    Case Asc("(") ' = maj 5
                         stxt = Replace(stxt, c, "5", 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(45)) ' = maj 6
+                    Case Asc("-") ' = maj 6
                         If Not WithOperator Then stxt = Replace(stxt, c, "6", 1, -1, CompareMethod.Binary)
                     Case Asc("è") ' = maj 7
                         stxt = Replace(stxt, c, "7", 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(95)) ' = maj 8
+                    Case Asc("_") ' = maj 8
                         stxt = Replace(stxt, c, "8", 1, -1, CompareMethod.Binary)
                     Case Asc("ç") ' = maj 9
                         stxt = Replace(stxt, c, "9", 1, -1, CompareMethod.Binary)
@@ -605,7 +598,7 @@ Public Class clControl
                         stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Asc(".")
                         stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
-                    Case Asc(Chr(13))
+                    Case Asc(vbCr)
                         stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
                     Case Asc(";")
                         stxt = Replace(stxt, c, IoCServiceLocator.GetRdMath().GetCurrencyDecimalSeparator, 1, -1, CompareMethod.Binary)
@@ -681,14 +674,14 @@ Public Class clControl
             ' Left and top are raised first, then right and bottom are pulled in, so a window
             ' larger than the work area ends aligned to the right and bottom edges.
             If (Screen.AllScreens.Length = 1) Then
-                Dim screenBounds As System.Windows.Forms.Screen
-                screenBounds = Screen.PrimaryScreen
+                Dim primaryScreen As System.Windows.Forms.Screen
+                primaryScreen = Screen.PrimaryScreen
 
-                If (_Window.Left < screenBounds.WorkingArea.Left) Then _Window.Left = screenBounds.WorkingArea.Left
-                If (_Window.Top < screenBounds.WorkingArea.Top) Then _Window.Top = screenBounds.WorkingArea.Top
+                If (_Window.Left < primaryScreen.WorkingArea.Left) Then _Window.Left = primaryScreen.WorkingArea.Left
+                If (_Window.Top < primaryScreen.WorkingArea.Top) Then _Window.Top = primaryScreen.WorkingArea.Top
 
-                If (_Window.Left + _Window.Width > screenBounds.WorkingArea.Left + screenBounds.WorkingArea.Width) Then _Window.Left = screenBounds.WorkingArea.Left + screenBounds.WorkingArea.Width - _Window.Width
-                If (_Window.Top + _Window.Height > screenBounds.WorkingArea.Top + screenBounds.WorkingArea.Height) Then _Window.Top = screenBounds.WorkingArea.Top + screenBounds.WorkingArea.Height - _Window.Height
+                If (_Window.Left + _Window.Width > primaryScreen.WorkingArea.Left + primaryScreen.WorkingArea.Width) Then _Window.Left = primaryScreen.WorkingArea.Left + primaryScreen.WorkingArea.Width - _Window.Width
+                If (_Window.Top + _Window.Height > primaryScreen.WorkingArea.Top + primaryScreen.WorkingArea.Height) Then _Window.Top = primaryScreen.WorkingArea.Top + primaryScreen.WorkingArea.Height - _Window.Height
             End If
 
 
