@@ -131,8 +131,7 @@ Public Class clTranslator
         Try
             ' "2021" and "myCADpassport" are the same keys GetLangage and GetLangageType read.
             ' Changing one without the others breaks the round trip.
-            Dim product As String = "2021"
-            Dim ds = DataSettings.LoadDataSettings(product, "myCADpassport", False, MyProductType.MYCADTOOLS)
+            Dim ds = DataSettings.LoadDataSettings("2021", "myCADpassport", False, MyProductType.MYCADTOOLS)
             ds.SaveXMLSetting("Settings", "ComboBoxLanguage.SelectedIndex", CInt(_Language))
             ' Clears the cached code so the next GetLangage reads the value just saved.
             pLanguage = ""
@@ -151,7 +150,6 @@ Public Class clTranslator
             ' Expected layout: root > section > Translation > one element per language. A
             ' different shape throws and ends in the fallback below.
             Dim root = CType(xmlNlsDoc.DocumentElement.FirstChild, XmlElement)
-            Dim labelTxt = String.Empty
             Dim firstNode = CType(root.FirstChild, XmlElement)
             Dim langages As New List(Of String)
 
@@ -240,8 +238,7 @@ Public Class clTranslator
             Dim language As String
             If pLanguage = "" Then
 
-                Dim product As String = "2021"
-                Dim ds = DataSettings.LoadDataSettings(product, "myCADpassport", False, MyProductType.MYCADTOOLS)
+                Dim ds = DataSettings.LoadDataSettings("2021", "myCADpassport", False, MyProductType.MYCADTOOLS)
                 Dim stLangFromIni As String = ds.GetXMLSetting("Settings", "ComboBoxLanguage.SelectedIndex", "")
                 ' Indexes 0 to 7 are mapped here. Indexes 8 to 12 name languages without an
                 ' e_Language member, which end as EN below, as they do through GetLangage. Any
@@ -317,9 +314,8 @@ Public Class clTranslator
         Try
 
             Dim txt As String = String.Empty
-            ' Despite its name, this holds the language code that is used as the element name in
-            ' the lookup.
-            Dim appName As String = Me.GetLangage
+            ' The language code is the element name in the lookup.
+            Dim language As String = Me.GetLangage
 
             ' txt is always empty at this point, so the lookup always runs.
             If String.IsNullOrEmpty(txt) Then
@@ -334,7 +330,7 @@ Public Class clTranslator
                 ' The label is placed inside single quotes in the XPath. A label containing an
                 ' apostrophe makes the expression invalid, and SelectSingleNode throws.
                 If xmlNodeMsg IsNot Nothing Then
-                    xmlLang = DirectCast(xmlNodeMsg.SelectSingleNode(appName), XmlElement)
+                    xmlLang = DirectCast(xmlNodeMsg.SelectSingleNode(language), XmlElement)
                     ' An element whose text is empty counts as missing and falls back to "en". A
                     ' single space is not empty, so it is returned as is.
                     If xmlLang Is Nothing OrElse xmlLang.InnerText = String.Empty Then
@@ -381,7 +377,7 @@ Public Class clTranslator
         Try
 
             Dim txt As String = String.Empty
-            Dim appName As String = Me.GetLangage
+            Me.GetLangage()
 
             If String.IsNullOrEmpty(txt) Then
 
@@ -710,8 +706,8 @@ ContextMenuRecurcive:
                     Dim lb As Controls.Label = CType(translateItem.Control, Controls.Label)
                     lb.Content = Traduction(translateItem.FullName)
                 Case "Expander"
-                    Dim ex As Controls.Expander = CType(translateItem.Control, Controls.Expander)
-                    ex.Header = Traduction(translateItem.FullName)
+                    Dim expander As Controls.Expander = CType(translateItem.Control, Controls.Expander)
+                    expander.Header = Traduction(translateItem.FullName)
                 Case "TabItem"
                     Dim tbi As Controls.TabItem = CType(translateItem.Control, Controls.TabItem)
                     tbi.Header = Traduction(translateItem.FullName)
@@ -727,15 +723,15 @@ ContextMenuRecurcive:
     ''' Each level extends the key prefix with the item's name, matching the keys written by
     ''' RecurciveMenuStrip.
     ''' </summary>
-    Private Sub RecurciveGetMenuStrip(ByVal oToolStripMenuItem As ToolStripMenuItem, ByVal stFormName2 As String)
+    Private Sub RecurciveGetMenuStrip(ByVal oToolStripMenuItem As ToolStripMenuItem, ByVal stKeyPrefix As String)
         Try
             For Each obj As Object In oToolStripMenuItem.DropDown.Items
                 If obj.GetType.Name = "ToolStripMenuItem" Then
                     Dim itemToolStripMenuItem As ToolStripMenuItem = CType(obj, ToolStripMenuItem)
-                    itemToolStripMenuItem.Text = Traduction(stFormName2 & "." & itemToolStripMenuItem.Name & ".Text")
-                    itemToolStripMenuItem.ToolTipText = Traduction(stFormName2 & "." & itemToolStripMenuItem.Name & ".ToolTipText")
+                    itemToolStripMenuItem.Text = Traduction(stKeyPrefix & "." & itemToolStripMenuItem.Name & ".Text")
+                    itemToolStripMenuItem.ToolTipText = Traduction(stKeyPrefix & "." & itemToolStripMenuItem.Name & ".ToolTipText")
 
-                    RecurciveGetMenuStrip(itemToolStripMenuItem, stFormName2 & "." & itemToolStripMenuItem.Name)
+                    RecurciveGetMenuStrip(itemToolStripMenuItem, stKeyPrefix & "." & itemToolStripMenuItem.Name)
                 End If
             Next
 
@@ -775,33 +771,26 @@ ContextMenuRecurcive:
     ''' reuse the Translations node already in memory.
     ''' </summary>
     Private Function CreateXmlFromForm(ByVal oControlParent As System.Windows.Forms.Control,
-                                       ByVal _FormName As String,
+                                       ByVal stFormName As String,
                                        ByVal stPathXML As String,
                                        Optional ByVal oToolTip As System.Windows.Forms.ToolTip = Nothing) As Boolean
         Try
 
-            Dim stFormName As String = _FormName
             Dim root As Xml.XmlNode
 
             If xmlCreateFileDoc.ChildNodes.Count() = 0 Then
                 If System.IO.File.Exists(stPathXML) Then
-                    Dim nlsFileExist As Boolean
                     ' msg010 is read from the embedded NLS resource, so that resource must be set
                     ' up before building a template.
-                    If System.Windows.Forms.MessageBox.Show(Traduction("msg010"), "RdStandard", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.Yes Then
-                        nlsFileExist = True
-                    Else
+                    If System.Windows.Forms.MessageBox.Show(Traduction("msg010"), "RdStandard", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then
                         Return False
                     End If
-                    If nlsFileExist Then
-                        ' Loading the existing file merges with it: labels already present keep
-                        ' their values.
-                        xmlCreateFileDoc.Load(stPathXML)
-                        root = xmlCreateFileDoc.DocumentElement
-                        ' The file must have NLS/Translations as its root. Any other layout leaves
-                        ' root as Nothing.
-                        root = xmlCreateFileDoc.SelectSingleNode("/NLS/Translations") 'Select a single node about the builded xpath, in this case Translations
-                    End If
+                    ' Loading the existing file merges with it: labels already present keep
+                    ' their values.
+                    xmlCreateFileDoc.Load(stPathXML)
+                    ' The file must have NLS/Translations as its root. Any other layout leaves
+                    ' root as Nothing.
+                    root = xmlCreateFileDoc.SelectSingleNode("/NLS/Translations") 'Select a single node about the builded xpath, in this case Translations
                 Else
                     ' fichier n'est pas présent il faut le créer
                     Dim oRoot As Xml.XmlNode
@@ -819,8 +808,7 @@ ContextMenuRecurcive:
 
             Select Case oControlParent.GetType.Name
                 Case "UserPanel"
-                    Dim oControl As System.Windows.Forms.Control = oControlParent
-                    Me.CreateNLSNode(xmlCreateFileDoc, root, stFormName & "." & oControlParent.Name & ".Text", oControl.Text)
+                    Me.CreateNLSNode(xmlCreateFileDoc, root, stFormName & "." & oControlParent.Name & ".Text", oControlParent.Text)
 
                 Case "TabControl"
                     Dim oTabControl As System.Windows.Forms.TabControl = CType(oControlParent, System.Windows.Forms.TabControl)
@@ -905,7 +893,7 @@ ContextMenuRecurcive:
             For Each oControl As System.Windows.Forms.Control In oControlParent.Controls
                 ' Tag "No translation" is not checked here, so excluded controls still appear in
                 ' the template.
-                Me.CreateXmlFromForm(oControl, _FormName, stPathXML, oToolTip)
+                Me.CreateXmlFromForm(oControl, stFormName, stPathXML, oToolTip)
             Next
 
             Return True
@@ -943,33 +931,33 @@ ContextMenuRecurcive:
             If Not xmlRootNode.SelectSingleNode("Translation[@Label='" & stName & "']") Is Nothing Then Exit Sub
 
             Dim element As XmlElement
-            Dim elementValue As XmlElement
-            Dim elementValue1 As XmlElement
-            Dim elementValue2 As XmlElement
+            Dim elementFr As XmlElement
+            Dim elementEn As XmlElement
+            Dim elementDe As XmlElement
             Dim attrib As XmlAttribute
 
             element = oXmlFile.CreateElement("Translation")
-            elementValue = oXmlFile.CreateElement("fr")
-            elementValue1 = oXmlFile.CreateElement("en")
-            elementValue2 = oXmlFile.CreateElement("de")
+            elementFr = oXmlFile.CreateElement("fr")
+            elementEn = oXmlFile.CreateElement("en")
+            elementDe = oXmlFile.CreateElement("de")
             attrib = oXmlFile.CreateAttribute("Label")
             attrib.Value = stName
             element.Attributes.Append(attrib)
-            element.AppendChild(elementValue)
-            element.AppendChild(elementValue1)
-            element.AppendChild(elementValue2)
+            element.AppendChild(elementFr)
+            element.AppendChild(elementEn)
+            element.AppendChild(elementDe)
             ' Designer text is stored as French. en and de get a single space, which Traduction
             ' returns as is instead of falling back to "en".
-            elementValue.InnerText = stValue
-            elementValue1.InnerText = " "
-            elementValue2.InnerText = " "
+            elementFr.InnerText = stValue
+            elementEn.InnerText = " "
+            elementDe.InnerText = " "
             xmlRootNode.AppendChild(element)
         Catch ex As Exception
             Throw
         End Try
     End Sub
 
-    Private Sub RecurciveMenuStrip(ByVal oToolStripMenuItem As ToolStripMenuItem, ByVal xmlRootNode As Xml.XmlNode, ByVal stFormName2 As String)
+    Private Sub RecurciveMenuStrip(ByVal oToolStripMenuItem As ToolStripMenuItem, ByVal xmlRootNode As Xml.XmlNode, ByVal stKeyPrefix As String)
         Try
             For Each obj As Object In oToolStripMenuItem.DropDown.Items
                 If obj.GetType.Name = "ToolStripMenuItem" Then
@@ -977,11 +965,11 @@ ContextMenuRecurcive:
                     ' Entries are created with the document that owns xmlRootNode, so they can be
                     ' appended to it.
                     Dim xmlHelpDoc As Xml.XmlDocument = xmlRootNode.OwnerDocument
-                    Me.CreateNLSNode(xmlHelpDoc, xmlRootNode, stFormName2 & "." & itemToolStripMenuItem.Name & ".Text", itemToolStripMenuItem.Text)
+                    Me.CreateNLSNode(xmlHelpDoc, xmlRootNode, stKeyPrefix & "." & itemToolStripMenuItem.Name & ".Text", itemToolStripMenuItem.Text)
                     If itemToolStripMenuItem.ToolTipText <> "" Then
-                        Me.CreateNLSNode(xmlHelpDoc, xmlRootNode, stFormName2 & "." & itemToolStripMenuItem.Name & ".ToolTipText", itemToolStripMenuItem.ToolTipText)
+                        Me.CreateNLSNode(xmlHelpDoc, xmlRootNode, stKeyPrefix & "." & itemToolStripMenuItem.Name & ".ToolTipText", itemToolStripMenuItem.ToolTipText)
                     End If
-                    Me.RecurciveMenuStrip(itemToolStripMenuItem, xmlRootNode, stFormName2 & "." & itemToolStripMenuItem.Name)
+                    Me.RecurciveMenuStrip(itemToolStripMenuItem, xmlRootNode, stKeyPrefix & "." & itemToolStripMenuItem.Name)
                 End If
             Next
 
@@ -997,7 +985,6 @@ ContextMenuRecurcive:
 
 #Region "Translations for Window"
     Private Function GetOwnerWindow(ByRef _Control As System.Windows.DependencyObject) As Windows.Window
-        Dim oWindow As System.Windows.Window = Nothing
         If _Control Is Nothing Then Return Nothing
         ' Only a direct subclass of Window matches, as XAML windows are. Window itself and deeper
         ' subclasses do not.
@@ -1012,7 +999,7 @@ ContextMenuRecurcive:
             End If
         Loop Until depobj Is Nothing
 
-        Return oWindow
+        Return Nothing
 
     End Function
 
@@ -1024,7 +1011,6 @@ ContextMenuRecurcive:
 
         ' Zero children gives -1, so the loop body does not run.
         Dim total_child As Integer = System.Windows.Media.VisualTreeHelper.GetChildrenCount(_Control) - 1
-        Dim stObj As String = "?"
         For i As Integer = 0 To total_child
 
             Try
@@ -1032,7 +1018,6 @@ ContextMenuRecurcive:
                 Dim oWindow As System.Windows.Window = Me.GetOwnerWindow(_Control)
 
                 Dim oTranslate As TranslateObject = New TranslateObject
-                stObj = child.GetType.Name
                 Select Case child.GetType.Name
 
                     Case "TabItem"
@@ -1096,12 +1081,12 @@ ContextMenuRecurcive:
                         End If
 
                     Case "Expander"
-                        Dim ex As Controls.Expander = CType(child, Controls.Expander)
-                        If ex.Tag <> "No translation" Then
-                            oTranslate.FullName = String.Format("{0}.{1}.Header", oWindow.Name, ex.Name)
-                            oTranslate.Text = ex.Header.ToString()
+                        Dim expander As Controls.Expander = CType(child, Controls.Expander)
+                        If expander.Tag <> "No translation" Then
+                            oTranslate.FullName = String.Format("{0}.{1}.Header", oWindow.Name, expander.Name)
+                            oTranslate.Text = expander.Header.ToString()
                             oTranslate.Control = child
-                            If ex.Name <> "" Then _Controls.Add(oTranslate)
+                            If expander.Name <> "" Then _Controls.Add(oTranslate)
                         End If
 
                     Case "Label"
