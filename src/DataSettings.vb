@@ -23,8 +23,8 @@ Public Class DataSettings
     End Function
 
 
-    Private Sub New(_Verion As String, _ProductName As String)
-        _pVersion = _Verion
+    Private Sub New(_Version As String, _ProductName As String)
+        _pVersion = _Version
         _pProductName = _ProductName
     End Sub
 
@@ -91,33 +91,30 @@ Public Class DataSettings
 
     Public Sub SaveXMLSetting(_Key As String, _Name As String, _Value As String) Implements IDataSettings.SaveXMLSetting
         Try
-            Try
-                Dim _XmlNode As XmlNode = pDataSettingsAsXmlDocument.DocumentElement
-                If Not _XmlNode Is Nothing Then
-                    Dim _ChildNode As XmlNode
-                    If Not "".Equals(_Key) Then
-                        _ChildNode = _XmlNode.SelectSingleNode(_Key)
-                        If _ChildNode Is Nothing Then
-                            _ChildNode = pDataSettingsAsXmlDocument.CreateNode(XmlNodeType.Element, _Key, "")
-                            _XmlNode.AppendChild(_ChildNode)
-                        End If
-                    Else
-                        _ChildNode = _XmlNode
+            Dim _XmlNode As XmlNode = pDataSettingsAsXmlDocument.DocumentElement
+            If Not _XmlNode Is Nothing Then
+                Dim _ChildNode As XmlNode
+                If Not "".Equals(_Key) Then
+                    _ChildNode = _XmlNode.SelectSingleNode(_Key)
+                    If _ChildNode Is Nothing Then
+                        _ChildNode = pDataSettingsAsXmlDocument.CreateNode(XmlNodeType.Element, _Key, "")
+                        _XmlNode.AppendChild(_ChildNode)
                     End If
-
-                    Dim _SubChildNode As XmlNode = _ChildNode.SelectSingleNode(_Name)
-                    If _SubChildNode Is Nothing Then
-                        _SubChildNode = pDataSettingsAsXmlDocument.CreateNode(XmlNodeType.Element, _Name, "")
-                        _ChildNode.AppendChild(_SubChildNode)
-                    End If
-
-                    _SubChildNode.InnerText = IoCServiceLocator.GetRdIO.ReplacePathToSpecialFolder(_Value)
-                    If Not String.IsNullOrEmpty(_pPath) Then pDataSettingsAsXmlDocument.Save(_pPath)
+                Else
+                    _ChildNode = _XmlNode
                 End If
-            Catch ex As Exception
-                Throw
-            End Try
-        Finally
+
+                Dim _SubChildNode As XmlNode = _ChildNode.SelectSingleNode(_Name)
+                If _SubChildNode Is Nothing Then
+                    _SubChildNode = pDataSettingsAsXmlDocument.CreateNode(XmlNodeType.Element, _Name, "")
+                    _ChildNode.AppendChild(_SubChildNode)
+                End If
+
+                _SubChildNode.InnerText = IoCServiceLocator.GetRdIO.ReplacePathToSpecialFolder(_Value)
+                If Not String.IsNullOrEmpty(_pPath) Then pDataSettingsAsXmlDocument.Save(_pPath)
+            End If
+        Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -408,8 +405,8 @@ Public Class DataSettings
         Dim _FI As FileInfo = New FileInfo(_pPath)
 
         Dim _1KB As Integer = 1024
-        Dim _XMB As Integer = CInt(Math.Pow(_1KB, 2))
-        If _FI.Length > 10 * _XMB Then
+        Dim _1MB As Integer = CInt(Math.Pow(_1KB, 2))
+        If _FI.Length > 10 * _1MB Then
             If Not blAlreadyAsked AndAlso System.Windows.Forms.MessageBox.Show(Nothing, String.Format(IoCServiceLocator.pStandardTranslator.Traduction("msg015"), _pPath), System.Windows.Forms.Application.ProductName, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.Yes Then
                 Try
                     My.Computer.FileSystem.DeleteFile(_pPath)
