@@ -1,6 +1,3 @@
-Imports System.ComponentModel.Design
-
-
 Public MustInherit Class Logger
     Implements ILogger
 
@@ -72,9 +69,9 @@ Public Class LoggerFactory
     Public Shared Function GetConsoleLogger(_LoggerLevel As LoggerLevel)
         Try
 
-            Dim ConsoleLogger = New ConsoleLogger()
-            ConsoleLogger.pLoggerLevel = _LoggerLevel
-            Return ConsoleLogger
+            Dim cnLogger = New ConsoleLogger()
+            cnLogger.pLoggerLevel = _LoggerLevel
+            Return cnLogger
 
         Catch ex As Exception
             Throw

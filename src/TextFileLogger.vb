@@ -1,4 +1,3 @@
-Imports System.ComponentModel.Design
 Imports System.IO
 
 Public Class TextFileLogger
@@ -153,7 +152,7 @@ Public Class TextFileLogger
     Public Function DeleteLogFile(Optional _NbDay As Integer = 5, Optional _MyProductType As MyProductType = MyProductType.MYCADTOOLS) As Integer
         Dim sPathTemp As String
         Dim sPath As String
-        Dim tbsBaseDirectory() As String
+        Dim tbsLogFiles() As String
         Dim lifCreationDate As Date
         Dim iErrors As Integer
         Dim sType As String
@@ -171,20 +170,20 @@ Public Class TextFileLogger
             End If
 
             ' Only .log files directly in the folder are considered.
-            tbsBaseDirectory = IO.Directory.GetFiles(sPath, "*.log")
+            tbsLogFiles = IO.Directory.GetFiles(sPath, "*.log")
 
             iErrors = 0
-            For Each sBaseDirectory As String In tbsBaseDirectory
+            For Each sLogFile As String In tbsLogFiles
                 'Verification de la date du fichier
 
-                lifCreationDate = IO.File.GetCreationTime(sBaseDirectory)
+                lifCreationDate = IO.File.GetCreationTime(sLogFile)
                 ' Age is in days, fractions included, and is measured from creation time rather
                 ' than last write. With 5, a file goes once it is more than 120 hours old.
                 If (DateTime.Now.ToOADate - lifCreationDate.ToOADate) > _NbDay Then
                     Try
-                        IO.File.Delete(sBaseDirectory)
+                        IO.File.Delete(sLogFile)
                     Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
-                        iErrors += +1
+                        iErrors += 1
                     End Try
                 End If
             Next
