@@ -149,7 +149,7 @@ Public Class Standard
 
     Public Function GetConsoleLogger(_LoggerLevel As LoggerLevel) As IConsoleLogger Implements IStandard.GetConsoleLogger
         Try
-            Return CType(myCADtools2020.RD.Librairies.RdStandard.LoggerFactory.GetConsoleLogger(_LoggerLevel), IConsoleLogger)
+            Return LoggerFactory.GetConsoleLogger(_LoggerLevel)
         Catch ex As Exception
             Throw
         End Try
