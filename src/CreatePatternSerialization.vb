@@ -49,24 +49,22 @@ Public Class CreatePatternSerialization
         End Try
     End Function
 
-    Public Function Serialize(Of T)(emps As T) As String Implements ICreatePatternSerialization.Serialize
-        Dim serializer = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+    Public Function Serialize(Of T)(_Instance As T) As String Implements ICreatePatternSerialization.Serialize
+        Dim serializer = New BinaryFormatter
 
         Using ms = New MemoryStream()
-            serializer.Serialize(ms, emps)
+            serializer.Serialize(ms, _Instance)
             Return Convert.ToBase64String(ms.ToArray())
         End Using
     End Function
 
-    Private Function Deserialize(Of T)(str As String) As T Implements ICreatePatternSerialization.Deserialize
-        Dim serializer = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        Dim arr As Byte() = Convert.FromBase64String(str)
+    Private Function Deserialize(Of T)(_Instance As String) As T Implements ICreatePatternSerialization.Deserialize
+        Dim serializer = New BinaryFormatter
+        Dim arr As Byte() = Convert.FromBase64String(_Instance)
 
         Using ms = New MemoryStream(arr)
             If ms IsNot Nothing Then
-                Dim o As Object = serializer.Deserialize(ms)
-                Dim data As T = CType(o, T)
-                Return data
+                Return CType(serializer.Deserialize(ms), T)
             End If
             Return Nothing
         End Using

@@ -122,13 +122,13 @@ End Interface
 Public Interface ISerialization(Of T)
     Function Serialize(_Instance As T) As String
     Function Deserialize(_Instance As String) As T
-    Function SerializeData(emps As T) As String
-    Function DeserializeData(str As String) As T
+    Function SerializeData(_Instance As T) As String
+    Function DeserializeData(_Instance As String) As T
 End Interface
 
 Public Interface ICreatePatternSerialization
-    Function Serialize(Of T)(emps As T) As String
-    Function Deserialize(Of T)(str As String) As T
+    Function Serialize(Of T)(_Instance As T) As String
+    Function Deserialize(Of T)(_Instance As String) As T
 End Interface
 
 Public Interface IDataSettings

@@ -17,8 +17,7 @@ Public Class clSerialization(Of T)
             Dim _XmlSerializer = New XmlSerializer(_Instance.GetType())
             Dim _StringWriter = New StringWriter()
             _XmlSerializer.Serialize(_StringWriter, _Instance)
-            Dim _Serialize = _StringWriter.ToString()
-            Return _Serialize
+            Return _StringWriter.ToString()
         Catch ex As Exception
             Throw
         End Try
@@ -28,30 +27,28 @@ Public Class clSerialization(Of T)
         Try
             Dim _Serializer = New XmlSerializer(GetType(T))
             Dim _StringReader = New StringReader(_Instance)
-            Dim _Deserialize = CType(_Serializer.Deserialize(_StringReader), T)
-            Return _Deserialize
+            Return CType(_Serializer.Deserialize(_StringReader), T)
         Catch ex As Exception
             Throw
         End Try
     End Function
 
-    Public Function SerializeData(emps As T) As String Implements ISerialization(Of T).SerializeData
+    Public Function SerializeData(_Instance As T) As String Implements ISerialization(Of T).SerializeData
         Dim bf = New BinaryFormatter()
         bf.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
         Using ms = New MemoryStream()
-            bf.Serialize(ms, emps)
+            bf.Serialize(ms, _Instance)
             Return Convert.ToBase64String(ms.ToArray())
         End Using
     End Function
 
-    Public Function DeserializeData(str As String) As T Implements ISerialization(Of T).DeserializeData
+    Public Function DeserializeData(_Instance As String) As T Implements ISerialization(Of T).DeserializeData
         Dim bf = New BinaryFormatter()
         bf.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple
-        Dim bytes As Byte() = Convert.FromBase64String(str)
+        Dim bytes As Byte() = Convert.FromBase64String(_Instance)
         Using ms = New MemoryStream(bytes)
             If ms IsNot Nothing Then
-                Dim _Object = bf.Deserialize(ms)
-                Return CType(_Object, T)
+                Return CType(bf.Deserialize(ms), T)
             Else
                 Return Nothing
             End If
