@@ -40,8 +40,7 @@ Public Class clMath
             ' Literal characters in a custom format need a backslash, as in the examples.
             Dim dtSec As TimeSpan = TimeSpan.FromSeconds(_lgSeconds)
 
-            Dim stResult As String = dtSec.ToString(_Format)
-            Return stResult
+            Return dtSec.ToString(_Format)
         Catch ex As ArgumentException
             Throw
         Catch ex As OverflowException
@@ -91,7 +90,7 @@ Public Class clMath
         Dim IntegerPart As String = String.Empty
         Dim Numerator As String = String.Empty
 
-        Dim p1, p2, p3, p4 As Double
+        Dim dbNumerator, dbDenominator, dbIntegerPart, dbResult As Double
 
         Dim SplitIntegerPart() As String
         Dim SplitFraction() As String
@@ -123,28 +122,27 @@ Public Class clMath
             Try
                 SplitFraction = Numerator.Split(New Char() {"/"c})
                 If SplitFraction.Count() = 2 Then
-                    p1 = Convert.ToDouble(Convert.ToDecimal(SplitFraction(0)))
-                    p2 = Convert.ToDouble(Convert.ToDecimal(SplitFraction(1)))
+                    dbNumerator = Convert.ToDouble(Convert.ToDecimal(SplitFraction(0)))
+                    dbDenominator = Convert.ToDouble(Convert.ToDecimal(SplitFraction(1)))
                     If String.IsNullOrEmpty(IntegerPart) Then
-                        p3 = 0
+                        dbIntegerPart = 0
                     Else
-                        p3 = Convert.ToDouble(Convert.ToDecimal(IntegerPart))
+                        dbIntegerPart = Convert.ToDouble(Convert.ToDecimal(IntegerPart))
                     End If
                     ' A zero denominator gives Infinity or NaN here, not an exception, because the
                     ' division is on Double.
-                    p4 = p1 / p2
-                    p4 += p3
+                    dbResult = dbNumerator / dbDenominator
+                    dbResult += dbIntegerPart
                 Else
-                    p1 = Convert.ToDouble(Convert.ToDecimal(IntegerPart + Numerator))
-                    p4 = p1
+                    dbResult = Convert.ToDouble(Convert.ToDecimal(IntegerPart + Numerator))
                 End If
             Catch eex As FormatException
-                p4 = 0
+                dbResult = 0
             Catch nreex As NullReferenceException
-                p4 = 0
+                dbResult = 0
             End Try
 
-            Return p4 * Signe
+            Return dbResult * Signe
         Catch ex As Exception
             Throw
         End Try
